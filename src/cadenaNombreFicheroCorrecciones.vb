@@ -1,0 +1,19 @@
+Imports System.IO
+
+''' <summary>
+''' Corrige un cadena con formato de Nombre de Ficheros
+''' </summary>
+Friend NotInheritable Class CadenaNombreFicheroCorrecciones
+    Implements ICadenaCorrecciones
+
+
+    Public Function CorregirFormato(ByVal nombreCompletoFichero As String) As String Implements ICadenaCorrecciones.CorregirFormato
+
+        Dim resultado As String = nombreCompletoFichero
+        ' Only alternate separators are turned into the platform separator. Doubled separators and
+        ' other text stay as they are. A Nothing argument throws.
+        resultado = nombreCompletoFichero.Replace(Path.AltDirectorySeparatorChar, Path.DirectorySeparatorChar)
+
+        Return resultado
+    End Function
+End Class
