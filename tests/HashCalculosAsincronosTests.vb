@@ -4,7 +4,7 @@ Imports System.Threading.Tasks
 Imports WpfHash2012Gui.Util.Criptografia
 
 ''' <summary>
-''' Jobs 3 and 4: the calculation that MainWindow starts and cancels.
+''' Jobs 3, 4 and 15: the calculation that MainWindow starts, cancels and releases.
 ''' </summary>
 Public Class HashCalculosAsincronosTests
     Implements IDisposable
@@ -82,6 +82,18 @@ Public Class HashCalculosAsincronosTests
             Assert.Throws(Of OperationCanceledException)(Sub() calculo.CancelTask())
             Assert.True(calculo.IsCancelled)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub DisposeLiberaLaTareaYElFichero()
+        Dim calculo = NuevoCalculo(HashMetodosE.Md5Hash)
+        calculo.CalculoAsincrono()
+
+        calculo.Dispose()
+
+        Assert.True(calculo.IsDisposed)
+        Assert.Null(calculo.ToFileStream)
+        Assert.False(calculo.IsCancelled)
     End Sub
 
 End Class

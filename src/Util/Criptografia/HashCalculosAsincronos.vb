@@ -272,7 +272,7 @@ Friend Class HashCalculosAsincronos : Inherits HashCalculos
     ''' Liverar los recursos
     ''' </summary>
     ''' <remarks></remarks>
-    Protected Overridable Overloads Sub Dispose(ByVal quienLLama As Boolean)
+    Protected Overrides Sub Dispose(ByVal quienLLama As Boolean)
         '
         If Not Me.IsDisposed Then
             '
@@ -286,7 +286,7 @@ Friend Class HashCalculosAsincronos : Inherits HashCalculos
                 End If
                 ' Runs after the task wait above, so the task gets its chance to stop before the
                 ' base class closes the stream it reads.
-                Me.Dispose()
+                MyBase.Dispose(quienLLama)
             Finally
                 '
                 Me.IsDisposed = True
