@@ -96,4 +96,16 @@ Public Class HashCalculosAsincronosTests
         Assert.False(calculo.IsCancelled)
     End Sub
 
+    <Fact>
+    Public Sub ToInformeRecogeFicheroTamañoMetodoYHash()
+        Using calculo = NuevoCalculo(HashMetodosE.Md5Hash)
+            calculo.CalculoSincrono()
+            Dim informe = calculo.ToInforme()
+
+            Assert.Contains(_fichero.Name, informe)
+            Assert.Matches("Tamaño en bytes +\[3\]", informe)
+            Assert.Matches("Md5Hash +\[900150983CD24FB0D6963F7D28E17F72\]", informe)
+        End Using
+    End Sub
+
 End Class

@@ -1,7 +1,8 @@
 Imports WpfHash2012Gui.Util.Ayuda
+Imports WpfHash2012Gui.Util.Ensamblado
 
 ''' <summary>
-''' Job 14: the text of the About window.
+''' Jobs 13 and 14: the program's title and version in the bug report and the About window.
 ''' </summary>
 Public Class MenuAyudaWpfTests
 
@@ -11,6 +12,21 @@ Public Class MenuAyudaWpfTests
 
         Assert.Contains("Title.......:  [WpfHash2012Gui]", informe)
         Assert.Matches("Version\.+: +\[V\.: \d+\.\d+\.\d+\.\d+\]", informe)
+    End Sub
+
+    <Fact>
+    Public Sub InformarDeUnBugLlevaLaVersionDeDosCifras()
+        Using informe As New WrapperAccesoAssemblyInfo
+            Assert.Matches("^V\.: \d+\.\d+$", informe.ToStringVersionDosCifras)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WrapperVersionInfoLlevaLasPartesNegativasACero()
+        Using version As New WrapperVersionInfo(2, -1, 3, -4)
+            Assert.Equal("V.: 2.0.3.0", version.ToStringVersionCuatroCifras)
+            Assert.Equal("V.: 2.0", version.ToStringVersionDosCifras)
+        End Using
     End Sub
 
 End Class
