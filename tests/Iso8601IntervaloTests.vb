@@ -38,6 +38,24 @@ Public Class Iso8601IntervaloTests
     End Sub
 
     <Fact>
+    Public Sub CopiarInicioYFinalFueraDeUtcNoDesplazaElMomento()
+        Dim zonaOriginal = Environment.GetEnvironmentVariable("TZ")
+        Try
+            Environment.SetEnvironmentVariable("TZ", "Asia/Tokyo")
+            TimeZoneInfo.ClearCachedData()
+            Dim origen As New Iso8601Intervalo(Inicio, Inicio.AddHours(2))
+
+            Dim copia As New Iso8601Intervalo(origen.FechaInicio, origen.FechaFinal)
+
+            Assert.Equal(Inicio, copia.FechaInicio)
+            Assert.Equal(Inicio.AddHours(2), copia.FechaFinal)
+        Finally
+            Environment.SetEnvironmentVariable("TZ", zonaOriginal)
+            TimeZoneInfo.ClearCachedData()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub InicioYFinalInvertidosSeIntercambian()
         Dim intervalo As New Iso8601Intervalo(Inicio.AddHours(2), Inicio)
 

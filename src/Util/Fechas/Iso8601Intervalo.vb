@@ -149,11 +149,12 @@ Public Class Iso8601Intervalo
     End Property
 
     ''' <summary>
-    ''' Returns the stored UTC clock time; DateTimeOffset.DateTime gives it Kind Unspecified.
+    ''' Returns the stored UTC clock time with Kind Utc, so assigning it to another interval keeps
+    ''' the same moment.
     ''' </summary>
     Public Property FechaInicio As DateTime
         Get
-            Return Me._fechaStartProceso.DateTime
+            Return Me._fechaStartProceso.UtcDateTime
         End Get
 
         Set(value As DateTime)
@@ -207,7 +208,7 @@ Public Class Iso8601Intervalo
 
     Public Property FechaFinal As DateTime
         Get
-            Return Me._fechaStopProceso.DateTime
+            Return Me._fechaStopProceso.UtcDateTime
         End Get
 
         Set(value As DateTime)
