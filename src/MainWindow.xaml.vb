@@ -118,7 +118,7 @@ Public Class MainWindow
     ''' Buttons, menus and the algorithm choice are locked first. The Finally block calls
     ''' BotonesReset to restore them after success, cancellation or error alike.
     ''' </summary>
-    Private Sub AccionButtonCalcularHash()
+    Private Async Sub AccionButtonCalcularHash()
         Dim hasMetodoCalculo As HashMetodosE = HashMetodosE.None
         Dim txtTamañoDelFichero As String = String.Empty
 
@@ -173,6 +173,9 @@ Public Class MainWindow
                                                                           "Tamaño del fichero [{0}]. Tiempo de cálculo trascurrido [{1:00}:{2:00}:{3:00},{4:0000}]", _
                                                                           txtTamañoDelFichero, _objIntervalo.Duracion.Hours, _objIntervalo.Duracion.Minutes, _objIntervalo.Duracion.Seconds, _objIntervalo.Duracion.Milliseconds)
 
+                    ' The GUI thread is free while it waits; Cancelar and Terminar release _objHash then.
+                    Await Task.Delay(100)
+                    If _objHash Is Nothing Then Throw New OperationCanceledException()
                 Loop While Not _objHash.CalculoAsincronoIsCompleted
 
                 'Mostramos el dato final

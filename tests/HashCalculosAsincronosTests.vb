@@ -75,11 +75,11 @@ Public Class HashCalculosAsincronosTests
     End Sub
 
     <Fact>
-    Public Sub CancelarLanzaOperationCanceled()
+    Public Sub CancelarPideLaCancelacionSinLanzar()
         Using calculo = NuevoCalculo(HashMetodosE.Sha512Hash)
             calculo.CalculoAsincrono()
 
-            Assert.Throws(Of OperationCanceledException)(Sub() calculo.CancelTask())
+            calculo.CancelTask()
             Assert.True(calculo.IsCancelled)
         End Using
     End Sub

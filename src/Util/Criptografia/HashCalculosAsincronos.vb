@@ -170,8 +170,6 @@ Friend Class HashCalculosAsincronos : Inherits HashCalculos
             ' Request cancellation of a task and its children
             Me._toKenCancelacionSource.Cancel()
             '
-            Me._toKenCancelacionSource.Token.ThrowIfCancellationRequested()
-            '
         End If
         '
     End Sub
