@@ -155,6 +155,9 @@ Public Class MainWindow
                 txtTamañoDelFichero = GetLengthSimplificado(Me.UC_NombreFichero1.ZToFileInfo.Length)
 
                 'Creamos el objeto de calculo
+                ' The previous one is released first; if the new one fails, the report shows "not calculated".
+                If _objHash IsNot Nothing Then _objHash.Dispose()
+                _objHash = Nothing
                 _objHash = New HashCalculosAsincronos(UC_NombreFichero1.ZToFileInfo, hasMetodoCalculo)
 
                 'Creamos 
