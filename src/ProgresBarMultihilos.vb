@@ -36,8 +36,12 @@ Public Class ProgresBarMultihilos
             Return MyBase.Value
         End Get
         Set(ByVal ptr_value As Double)
-            ' The comparison uses the unclamped value, so an equal value skips the dispatch.
-            If (MyBase.Value <> ptr_value) Then
+            ' Off the dispatcher thread the whole setter, comparison and clamp included, runs
+            ' through the Dispatcher. The comparison uses the unclamped value, so an equal value
+            ' skips the dispatch.
+            If Not Me.Dispatcher.CheckAccess() Then
+                Me.Dispatcher.Invoke(New Action(Sub() Me.Value = ptr_value))
+            ElseIf (MyBase.Value <> ptr_value) Then
                 Me.SetValor(ptr_value)
             End If
         End Set
@@ -58,7 +62,8 @@ Public Class ProgresBarMultihilos
             Return MyBase.Maximum
         End Get
         Set(ByVal ptr_valor As Double)
-            If (MyBase.Maximum <> ptr_valor) Then
+            ' Off the dispatcher thread the base value is not read; the new one is always dispatched.
+            If Not Me.Dispatcher.CheckAccess() OrElse (MyBase.Maximum <> ptr_valor) Then
                 Me.SetMaximum(ptr_valor)
             End If
         End Set
@@ -75,7 +80,8 @@ Public Class ProgresBarMultihilos
             Return MyBase.Minimum
         End Get
         Set(ByVal ptr_valor As Double)
-            If (MyBase.Minimum <> ptr_valor) Then
+            ' Off the dispatcher thread the base value is not read; the new one is always dispatched.
+            If Not Me.Dispatcher.CheckAccess() OrElse (MyBase.Minimum <> ptr_valor) Then
                 Me.SetMinimum(ptr_valor)
             End If
         End Set

@@ -65,7 +65,8 @@ Public Class Uc_TextBoxSimpleMultihilos
         '
         Set(ByVal value As String)
             '
-            If Me.TextBoxContenido.Text <> value Then
+            ' Off the dispatcher thread the text is not read; the new one is always dispatched.
+            If Not Me.Dispatcher.CheckAccess() OrElse Me.TextBoxContenido.Text <> value Then
                 '
                 SetValor(value)
                 '
