@@ -49,7 +49,7 @@ Friend NotInheritable Class WpfLanzarNavegador
   Friend Shared Function MostarTextoToNavegador(unTexto As String) As System.Windows.Controls.ValidationResult
     Dim uneTextoFichero As String
     ' GetTempFileName creates a zero-byte file; only its directory and base name are reused for
-    ' the .html path.
+    ' the .html path, and it is deleted with the page.
     uneTextoFichero = System.IO.Path.GetTempFileName
 
     Dim unDirectorioDelTempFileName As String = IO.Path.GetDirectoryName(uneTextoFichero)
@@ -93,12 +93,13 @@ Friend NotInheritable Class WpfLanzarNavegador
     Loop
 
     unFicheroTemporal.Delete()
+    IO.File.Delete(uneTextoFichero)
     If borrarDirectorio Then
       ' Delete(False) throws if the directory is not empty.
       unFicheroTemporal.Directory.Delete(False)
     End If
 
-    Return New System.Windows.Controls.ValidationResult(False, String.Empty)
+    Return New System.Windows.Controls.ValidationResult(True, String.Empty)
   End Function
 
 End Class
