@@ -20,8 +20,9 @@ Friend NotInheritable Class WpfLanzarNotepad
   ''' Lanza al proceso notepad.exe del sistema sin parametros 
   ''' </summary>
   Friend Shared Function TryLanzarNotepad() As System.Windows.Controls.ValidationResult
-    'Lanzamos el Notepad con un texto vacio
-    Return MostarTextoToNotePad(String.Empty)
+    'Lanzamos el Notepad sin fichero: un texto vacio daria un fichero vacio, que se rechaza
+    Process.Start(System.IO.Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.System), "notepad.exe"))
+    Return New System.Windows.Controls.ValidationResult(True, String.Empty)
   End Function
 
 
