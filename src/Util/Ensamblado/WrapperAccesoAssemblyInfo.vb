@@ -111,11 +111,11 @@ Public Class WrapperAccesoAssemblyInfo : Implements IDisposable
     Public Function AssemblyTitle() As String
 
         ' Devolver el AssemblyTitle
-        Dim assemblyTitleStr As String = AccesoFileVersionInfo().ProductName
+        Dim assemblyTitleStr As String = AccesoFileVersionInfo().FileDescription
 
         ' Recoger las alternativas
         If (String.IsNullOrWhiteSpace(assemblyTitleStr)) Then
-            assemblyTitleStr = AccesoFileVersionInfo().FileDescription
+            assemblyTitleStr = AccesoFileVersionInfo().ProductName
         End If
         If (String.IsNullOrWhiteSpace(assemblyTitleStr)) Then
             assemblyTitleStr = AccesoFileVersionInfo().InternalName
@@ -178,12 +178,12 @@ Public Class WrapperAccesoAssemblyInfo : Implements IDisposable
     End Function ' EjecutableToFileInfo
 
     Public Function ProductVersion() As String
-        Return AssemblyFileVersion()
+        Return AccesoFileVersionInfo().ProductVersion
     End Function ' "ProductVersion"
 
     Public Function AssemblyFileVersion() As String
 
-        Return AccesoFileVersionInfo().ProductVersion
+        Return AccesoFileVersionInfo().FileVersion
 
     End Function ' "AssemblyFileVersion"
 
