@@ -361,6 +361,8 @@ Friend Class HashCalculos : Implements IDisposable
             '
         Finally
             '
+            ' GetHash hands in a new instance on each call, so it is released here.
+            algoritmoCriptografico.Dispose()
             'dejamos la posicion del fichero como se ha recibido
             fs.Seek(posicionTrabajo, SeekOrigin.Begin)
             '
