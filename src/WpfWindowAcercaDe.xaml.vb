@@ -15,8 +15,8 @@ Partial Public Class WpfWindowAcercaDe
   End Sub
 
   Private Sub Button1_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles Button1.Click
-    ' The ValidationResult returned here is not inspected by this handler.
-    InformarDeUnBug.Informar()
+    ' Same action as the help menu, which shows the reason when the report cannot be sent.
+    MenuAyudaWpf.AccionDeMenuAyudaInformarDeUnBUGoMejora()
   End Sub
 
 End Class

@@ -16,6 +16,7 @@ Public Class InformarDeUnBug
 
     Dim appTitle As String = informe.AssemblyTitle
     Dim appVersion As String = informe.ToStringVersionDosCifras
+    informe.Dispose()
     Try
       Dim subject As String = String.Format("[BUG/Mejora] - {0}  v{1}", appTitle, appVersion)
       Dim mailtoLink = String.Empty

@@ -70,7 +70,9 @@ Public Class MenuAyudaWpf
   End Function
 
   Friend Shared Sub AccionDeMenuAyudaInformarDeUnBUGoMejora()
-    InformarDeUnBug.Informar()
+    ' An invalid result (no network, no mail handler) is shown with its reason.
+    Dim unVR = InformarDeUnBug.Informar()
+    If Not unVR.IsValid Then MessageBoxShow("Información", Convert.ToString(unVR.ErrorContent))
   End Sub
 
   Private Shared Sub MessageBoxShow(caption As String, messageBoxText As String)
