@@ -257,9 +257,10 @@ Partial Public Class UC_NombreFichero
         TextBoxNombreCompletoFichero.SelectAll()
         TextBoxNombreCompletoFichero.Copy()
 
+        ' The caret goes first: setting it afterwards would collapse the restored selection.
+        TextBoxNombreCompletoFichero.CaretIndex = caretIndexOriginal_
         TextBoxNombreCompletoFichero.SelectionStart = indexOriginal_
         TextBoxNombreCompletoFichero.SelectionLength = lengthOriginal_
-        TextBoxNombreCompletoFichero.CaretIndex = caretIndexOriginal_
     End Sub
 
     Private Sub MenuContextualBorrar_Click(sender As Object, e As System.Windows.RoutedEventArgs)
