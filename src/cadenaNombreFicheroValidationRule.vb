@@ -70,6 +70,11 @@ Friend NotInheritable Class cadenaNombreFicheroValidationRule
             ' in the Catch below, not in the character checks.
             Dim nombreCorrectoFichero As String = Path.GetFileName(value_)
 
+            ' A path ending in a separator has no file name to check.
+            If (nombreCorrectoFichero.Length = 0) Then
+                Return New ValidationResult(False, "El nombre de fichero no puede ser una cadena vacia (Empty)")
+            End If
+
             ' -----------------------------------------------------
             ' Comprobacion de los caracteres permitidos en el 
             ' Nombre del Fichero
