@@ -119,7 +119,7 @@ Public Class MainWindow
     ''' BotonesReset to restore them after success, cancellation or error alike.
     ''' </summary>
     Private Async Sub AccionButtonCalcularHash()
-        Dim hasMetodoCalculo As HashMetodosE = HashMetodosE.None
+        Dim hashMetodoCalculo As HashMetodosE = HashMetodosE.None
         Dim txtTamañoDelFichero As String = String.Empty
 
         'Deshabilitados los botones
@@ -149,7 +149,7 @@ Public Class MainWindow
             ' Otherwise the file error is shown and the previous result is cleared.
             If UC_NombreFichero1.ZIsValid Then
                 'Leemos el radio buton que este pulsado en estos momentos
-                hasMetodoCalculo = GetRadioButtonPulsado()
+                hashMetodoCalculo = GetRadioButtonPulsado()
 
                 'Obtenemos el tamaño del fichero 
                 txtTamañoDelFichero = GetLengthSimplificado(Me.UC_NombreFichero1.ZToFileInfo.Length)
@@ -158,7 +158,7 @@ Public Class MainWindow
                 ' The previous one is released first; if the new one fails, the report shows "not calculated".
                 If _objHash IsNot Nothing Then _objHash.Dispose()
                 _objHash = Nothing
-                _objHash = New HashCalculosAsincronos(UC_NombreFichero1.ZToFileInfo, hasMetodoCalculo)
+                _objHash = New HashCalculosAsincronos(UC_NombreFichero1.ZToFileInfo, hashMetodoCalculo)
 
                 'Creamos 
                 _objIntervalo = New Iso8601Intervalo()
@@ -304,33 +304,33 @@ Public Class MainWindow
     ''' </summary>
     ''' <remarks></remarks>
     Private Function GetRadioButtonPulsado() As HashMetodosE
-        Dim hasMetodoCalculo As HashMetodosE = HashMetodosE.None
+        Dim hashMetodoCalculo As HashMetodosE = HashMetodosE.None
 
         If RadioButtonMd5.IsChecked = True Then
-            hasMetodoCalculo = HashMetodosE.Md5Hash
+            hashMetodoCalculo = HashMetodosE.Md5Hash
 
         ElseIf RadioButtonSha1.IsChecked = True Then
-            hasMetodoCalculo = HashMetodosE.Sha1Hash
+            hashMetodoCalculo = HashMetodosE.Sha1Hash
 
         ElseIf RadioButtonSha256.IsChecked = True Then
-            hasMetodoCalculo = HashMetodosE.Sha256Hash
+            hashMetodoCalculo = HashMetodosE.Sha256Hash
 
         ElseIf RadioButtonSha384.IsChecked = True Then
-            hasMetodoCalculo = HashMetodosE.Sha384Hash
+            hashMetodoCalculo = HashMetodosE.Sha384Hash
 
         ElseIf RadioButtonSha512.IsChecked = True Then
-            hasMetodoCalculo = HashMetodosE.Sha512Hash
+            hashMetodoCalculo = HashMetodosE.Sha512Hash
 
         End If
 
         ' If no radio button is checked, MD5 is used and its button is checked so the screen
         ' matches the method used.
-        If hasMetodoCalculo = HashMetodosE.None Then
+        If hashMetodoCalculo = HashMetodosE.None Then
             RadioButtonMd5.IsChecked = True
-            hasMetodoCalculo = HashMetodosE.Md5Hash
+            hashMetodoCalculo = HashMetodosE.Md5Hash
         End If
 
-        Return hasMetodoCalculo
+        Return hashMetodoCalculo
     End Function
 
     ''' <summary>

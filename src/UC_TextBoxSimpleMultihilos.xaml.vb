@@ -27,7 +27,7 @@ Public Class Uc_TextBoxSimpleMultihilos
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub TextBoxNombreCompletoFichero_TextChanged(sender As Object, e As TextChangedEventArgs) Handles TextBoxContenido.TextChanged
+    Private Sub TextBoxContenido_TextChanged(sender As Object, e As TextChangedEventArgs) Handles TextBoxContenido.TextChanged
         '
         Me.TextBoxContenido.ToolTip = Me.TextBoxContenido.Text
         '

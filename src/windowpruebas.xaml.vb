@@ -8,9 +8,9 @@ Public Class WindowPruebas
     ''' </summary>
     Private Sub Button1_Click(sender As Object, e As Windows.RoutedEventArgs) Handles Button1.Click
         Dim test = HashMetodosE.Sha256Hash
-        Dim resultado1Combertido = New HashMetodosEToStringConverter()
-        Dim resultado = resultado1Combertido.Convert(test)
-        test = CType(resultado1Combertido.ConvertBack(resultado + "q"), HashMetodosE)
+        Dim convertidor = New HashMetodosEToStringConverter()
+        Dim resultado = convertidor.Convert(test)
+        test = CType(convertidor.ConvertBack(resultado + "q"), HashMetodosE)
         Stop
     End Sub
 End Class

@@ -339,7 +339,7 @@ Friend Class HashCalculos : Implements IDisposable
             'nos situamos al inicio del Stream
             fs.Seek(0, SeekOrigin.Begin)
             '
-            Dim alDo As New System.Text.StringBuilder()
+            Dim cadenaHash As New System.Text.StringBuilder()
             ' ComputeHash reads from the current position to the end. The Seek to 0 above makes it
             ' cover the whole file, wherever the caller left the stream.
             Dim hash() As Byte = algoritmoCriptografico.ComputeHash(fs)
@@ -348,12 +348,12 @@ Friend Class HashCalculos : Implements IDisposable
             For Each b As Byte In hash
                 ' "X2" gives two uppercase hex digits per byte, e.g. 10 -> "0A". Result lengths:
                 ' MD5 32, SHA-1 40, SHA-256 64, SHA-384 96, SHA-512 128 characters.
-                alDo.Append(b.ToString("X2", CultureInfo.CurrentCulture))
+                cadenaHash.Append(b.ToString("X2", CultureInfo.CurrentCulture))
             Next
 
             ' The Finally block still runs after this Return and restores the caller's stream
             ' position.
-            Return alDo.ToString
+            Return cadenaHash.ToString
             '
         Catch ex As Exception
             '

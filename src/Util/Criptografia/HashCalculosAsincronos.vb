@@ -18,7 +18,7 @@ Friend Class HashCalculosAsincronos : Inherits HashCalculos
     Private _agenda As TaskScheduler
     '
     <NonSerialized()>  _
-    Private _toKenCancelacionSource As CancellationTokenSource
+    Private _tokenCancelacionSource As CancellationTokenSource
     '
     <NonSerialized()>  _
     Private _factoriaTareas As TaskFactory = Nothing
@@ -73,12 +73,12 @@ Friend Class HashCalculosAsincronos : Inherits HashCalculos
         'iniciamos el objeto para cancelar el proceso
         CreateCancellation()
         '
-        Me._factoriaTareas = New TaskFactory(Me._toKenCancelacionSource.Token, TaskCreationOptions.None, TaskContinuationOptions.None, Me._agenda)
+        Me._factoriaTareas = New TaskFactory(Me._tokenCancelacionSource.Token, TaskCreationOptions.None, TaskContinuationOptions.None, Me._agenda)
         ' Runs CalculoSincrono as a task on the scheduler that is current at call time. Outside a
         ' task, that is the default thread-pool scheduler. If the token is cancelled before the
         ' task starts, it ends Canceled without hashing. Once hashing has started it runs to the
         ' end.
-        Me._tareaLocal = Me._factoriaTareas.StartNew(accionDelegado(), Me._toKenCancelacionSource.Token, TaskCreationOptions.LongRunning, Me._agenda)
+        Me._tareaLocal = Me._factoriaTareas.StartNew(accionDelegado(), Me._tokenCancelacionSource.Token, TaskCreationOptions.LongRunning, Me._agenda)
         '
     End Sub
 
@@ -133,7 +133,7 @@ Friend Class HashCalculosAsincronos : Inherits HashCalculos
             If Me._tareaLocal Is Nothing Then
                 Return False
             Else
-                Return Me._toKenCancelacionSource.IsCancellationRequested
+                Return Me._tokenCancelacionSource.IsCancellationRequested
             End If
         End Get
     End Property
@@ -143,10 +143,10 @@ Friend Class HashCalculosAsincronos : Inherits HashCalculos
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub CreateCancellation()
-        Me._toKenCancelacionSource = New CancellationTokenSource()
+        Me._tokenCancelacionSource = New CancellationTokenSource()
         ' True makes the callback run through the SynchronizationContext captured here, e.g. the
         ' WPF dispatcher when this is called from the UI thread.
-        Me._toKenCancelacionSource.Token.Register(New Action(AddressOf ejecutarAlCancelarElProcesoDelegado), True)
+        Me._tokenCancelacionSource.Token.Register(New Action(AddressOf ejecutarAlCancelarElProcesoDelegado), True)
     End Sub
 
     ''' <summary>
@@ -168,7 +168,7 @@ Friend Class HashCalculosAsincronos : Inherits HashCalculos
         If Me._tareaLocal IsNot Nothing Then
             '
             ' Request cancellation of a task and its children
-            Me._toKenCancelacionSource.Cancel()
+            Me._tokenCancelacionSource.Cancel()
             '
         End If
         '
@@ -236,11 +236,11 @@ Friend Class HashCalculosAsincronos : Inherits HashCalculos
             Me._agenda = Nothing
         End If
         '
-        If Me._toKenCancelacionSource IsNot Nothing Then
+        If Me._tokenCancelacionSource IsNot Nothing Then
             ' After this, _tareaLocal is also Nothing, so IsCancelled returns False and CancelTask
             ' does nothing.
-            Me._toKenCancelacionSource.Dispose()
-            Me._toKenCancelacionSource = Nothing
+            Me._tokenCancelacionSource.Dispose()
+            Me._tokenCancelacionSource = Nothing
         End If
         '
         If Me._factoriaTareas IsNot Nothing Then

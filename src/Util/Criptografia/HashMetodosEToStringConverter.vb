@@ -11,17 +11,17 @@ Namespace Util.Criptografia
 ''' <example>
 ''' <code>
 '''  Dim c = New TextBox() With { .CharacterCasing = CharacterCasing.Upper }
-'''  Dim cvt As ValueConverter(Of MetodosHashE, String) = Function(d) d.toString() 
+'''  Dim cvt As ValueConverter(Of HashMetodosE, String) = Function(d) d.toString() 
 '''  Dim b As New Binding()
 '''  b.Converter = cvt
 '''  Dim valorStr As String = c.Text
 '''  Dim valorHm = CType(b.Converter.Convert(valorStr, Nothing, Nothing, Nothing), HashMetodosE)
 '''  
-'''  Dim cvtback As ValueConverter(Of String, MetodosHashE) = Function(d) ParseReturn(
-'''                                         d, StringComparison.OrdinalIgnoreCase, MetodosHashE.None, "Ninguna")
+'''  Dim cvtback As ValueConverter(Of String, HashMetodosE) = Function(d) ParseReturn(
+'''                                         d, StringComparison.OrdinalIgnoreCase, HashMetodosE.None, "Ninguna")
 '''  Dim b2 As New Binding()
 '''  b2.Converter = cvtback
-'''  Dim valorHm = MetodosHashE.Md5Hash
+'''  Dim valorHm = HashMetodosE.Md5Hash
 '''  Dim valorStr = DirectCast(b2.Converter.ConvertBack(valorHm, Nothing, Nothing, Nothing), String) 
 ''' </code>
 ''' </example>
@@ -37,8 +37,8 @@ Friend Class HashMetodosEToStringConverter
     ''' instead of UnsetValue.
     ''' </summary>
     Public Function Convert(value As HashMetodosE) As String
-        Dim srtType As Type = String.Empty.GetType()
-        Dim result = Convert(value, srtType, Nothing, CultureInfo.CurrentCulture)
+        Dim strType As Type = String.Empty.GetType()
+        Dim result = Convert(value, strType, Nothing, CultureInfo.CurrentCulture)
         If result Is DependencyProperty.UnsetValue Then
             Throw New ArgumentException("Ha habido un problema en la conversion del tipo [MetodosHashE] al tipo [System.String] " _
                                         )

@@ -39,7 +39,7 @@ Public Class WrapperAccesoAssemblyInfo : Implements IDisposable
 
     ''' <summary>
     ''' Constructor: 
-    ''' Creación de un WrapperAccesoInfoVersion y vinculación con el ensamblado 
+    ''' Creación de un WrapperAccesoAssemblyInfo y vinculación con el ensamblado 
     ''' en ejecución.
     ''' </summary>
     Public Sub New()
@@ -47,7 +47,7 @@ Public Class WrapperAccesoAssemblyInfo : Implements IDisposable
     End Sub ' New
 
     ''' <summary>
-    ''' Constructor de WrapperAccesoInfoVersion
+    ''' Constructor de WrapperAccesoAssemblyInfo
     ''' </summary>
     ''' <param name="ensambladoEnEjecucion">
     ''' Parámetro con el ensamblado a procesar.
@@ -63,7 +63,7 @@ Public Class WrapperAccesoAssemblyInfo : Implements IDisposable
                 _fileVersionInfo = FileVersionInfo.GetVersionInfo(_ensambladoEnEjecucion.Location)
             End If
 
-        Catch en As Exception
+        Catch ex As Exception
 
             Throw
 
@@ -83,7 +83,7 @@ Public Class WrapperAccesoAssemblyInfo : Implements IDisposable
                 _fileVersionInfo = FileVersionInfo.GetVersionInfo(_ensambladoEnEjecucion.Location)
             End If
 
-        Catch de As Exception
+        Catch ex As Exception
 
             Throw
 

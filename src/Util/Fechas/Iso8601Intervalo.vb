@@ -452,21 +452,21 @@ Public Class Iso8601Intervalo
     Private Function WriteIntervaloInicioFin(cadenaFormato As String) As String
         Dim iPrp As IFormatProvider = CultureInfo.CurrentCulture
 
-        Dim iniciotTemporal, finTemporal As String
-        iniciotTemporal = cadenaFormato
+        Dim inicioTemporal, finTemporal As String
+        inicioTemporal = cadenaFormato
         finTemporal = cadenaFormato
-        iniciotTemporal += "Z"
+        inicioTemporal += "Z"
         finTemporal += "Z"
 
         'el intervalo de tiempo es una marca relativa al origen de los tiempos asi que la compararé con una de referencia
-        Dim nIniciotTemporal As String
+        Dim nInicioTemporal As String
 
-        nIniciotTemporal = String.Format(iPrp, iniciotTemporal, Me.FechaInicio.Year, Me.FechaInicio.Month, Me.FechaInicio.Day,
+        nInicioTemporal = String.Format(iPrp, inicioTemporal, Me.FechaInicio.Year, Me.FechaInicio.Month, Me.FechaInicio.Day,
                                          Me.FechaInicio.Hour, Me.FechaInicio.Minute, Me.FechaInicio.Second, Me.FechaInicio.Millisecond)
         Dim nFinTemporal As String
         nFinTemporal = String.Format(iPrp, finTemporal, Me.FechaFinal.Year, Me.FechaFinal.Month, Me.FechaFinal.Day,
                                      Me.FechaFinal.Hour, Me.FechaFinal.Minute, Me.FechaFinal.Second, Me.FechaFinal.Millisecond)
-        Return nIniciotTemporal + "/" + nFinTemporal
+        Return nInicioTemporal + "/" + nFinTemporal
 
     End Function
 
@@ -481,11 +481,11 @@ Public Class Iso8601Intervalo
         cadenaFormato = "{0:0000}-{1:00}-{2:00}T{3:00}:{4:00}:{5:00},{6:000}"
         cadenaFormato += "Z"
 
-        Dim nIniciotTemporal As String
+        Dim nInicioTemporal As String
 
-        nIniciotTemporal = String.Format(iPrp, cadenaFormato, Me.FechaInicio.Year, Me.FechaInicio.Month, Me.FechaInicio.Day,
+        nInicioTemporal = String.Format(iPrp, cadenaFormato, Me.FechaInicio.Year, Me.FechaInicio.Month, Me.FechaInicio.Day,
                                          Me.FechaInicio.Hour, Me.FechaInicio.Minute, Me.FechaInicio.Second, Me.FechaInicio.Millisecond)
-        Return nIniciotTemporal
+        Return nInicioTemporal
 
     End Function
 

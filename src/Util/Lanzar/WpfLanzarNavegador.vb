@@ -47,13 +47,13 @@ Friend NotInheritable Class WpfLanzarNavegador
   ''' associated with .html.
   ''' </summary>
   Friend Shared Function MostarTextoToNavegador(unTexto As String) As System.Windows.Controls.ValidationResult
-    Dim uneTextoFichero As String
+    Dim unTempFileName As String
     ' GetTempFileName creates a zero-byte file; only its directory and base name are reused for
     ' the .html path, and it is deleted with the page.
-    uneTextoFichero = System.IO.Path.GetTempFileName
+    unTempFileName = System.IO.Path.GetTempFileName
 
-    Dim unDirectorioDelTempFileName As String = IO.Path.GetDirectoryName(uneTextoFichero)
-    Dim unNombreFichero As String = IO.Path.GetFileNameWithoutExtension(uneTextoFichero)
+    Dim unDirectorioDelTempFileName As String = IO.Path.GetDirectoryName(unTempFileName)
+    Dim unNombreFichero As String = IO.Path.GetFileNameWithoutExtension(unTempFileName)
 
     Dim unFicheroTemporal As FileInfo = Nothing
     unFicheroTemporal = New FileInfo(IO.Path.Combine(unDirectorioDelTempFileName, unNombreFichero & ".html"))
@@ -93,7 +93,7 @@ Friend NotInheritable Class WpfLanzarNavegador
     Loop
 
     unFicheroTemporal.Delete()
-    IO.File.Delete(uneTextoFichero)
+    IO.File.Delete(unTempFileName)
     If borrarDirectorio Then
       ' Delete(False) throws if the directory is not empty.
       unFicheroTemporal.Directory.Delete(False)
