@@ -42,10 +42,8 @@ Public Class Uc_TextBoxSimpleMultihilos
     ''' <remarks></remarks>
     Private Sub SetValor(ByVal unTexto As String)
         '
-        Dim valorAasignar As String = unTexto
-        '
         'estamos seguro que se ejecutara a traves de la bomba de mensajes del Windows Runtime y aun que haya multitarea activada no tendremos problema
-        Me.Dispatcher.Invoke(New Action(Sub() TextBoxContenido.Text = valorAasignar), Windows.Threading.DispatcherPriority.ApplicationIdle)
+        Me.Dispatcher.Invoke(New Action(Sub() TextBoxContenido.Text = unTexto), Windows.Threading.DispatcherPriority.ApplicationIdle)
         '
     End Sub
 

@@ -9,10 +9,9 @@ Friend NotInheritable Class CadenaNombreFicheroCorrecciones
 
     Public Function CorregirFormato(ByVal nombreCompletoFichero As String) As String Implements ICadenaCorrecciones.CorregirFormato
 
-        Dim resultado As String = nombreCompletoFichero
         ' Only alternate separators are turned into the platform separator. Doubled separators and
         ' other text stay as they are. A Nothing argument throws.
-        resultado = nombreCompletoFichero.Replace(Path.AltDirectorySeparatorChar, Path.DirectorySeparatorChar)
+        Dim resultado As String = nombreCompletoFichero.Replace(Path.AltDirectorySeparatorChar, Path.DirectorySeparatorChar)
 
         Return resultado
     End Function

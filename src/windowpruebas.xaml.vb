@@ -10,7 +10,7 @@ Public Class WindowPruebas
         Dim test = HashMetodosE.Sha256Hash
         Dim convertidor = New HashMetodosEToStringConverter()
         Dim resultado = convertidor.Convert(test)
-        test = CType(convertidor.ConvertBack(resultado + "q"), HashMetodosE)
+        test = convertidor.ConvertBack(resultado + "q")
         Stop
     End Sub
 End Class

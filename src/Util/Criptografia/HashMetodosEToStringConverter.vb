@@ -37,7 +37,7 @@ Friend Class HashMetodosEToStringConverter
     ''' instead of UnsetValue.
     ''' </summary>
     Public Function Convert(value As HashMetodosE) As String
-        Dim strType As Type = String.Empty.GetType()
+        Dim strType As Type = GetType(String)
         Dim result = Convert(value, strType, Nothing, CultureInfo.CurrentCulture)
         If result Is DependencyProperty.UnsetValue Then
             Throw New ArgumentException("Ha habido un problema en la conversion del tipo [MetodosHashE] al tipo [System.String] " _
